@@ -618,4 +618,47 @@ namespace AxEvvaVik {
             this.parent = parent;
         }
     }
+    
+    /// <summary>
+    /// Wrapper for the EvvaVik viewer window. It derives from Control, not AxHost, since Mono's
+    /// AxHost cannot host ActiveX on Linux; it creates an XGIS_Viewer and forwards to it.
+    /// </summary>
+    [DesignTimeVisible(true)]
+    public class AxXGIS_ViewerWnd : Control, ISupportInitialize {
+        
+        private EvvaVik.XGIS_Viewer ocx = new EvvaVik.XGIS_Viewer();
+        
+        /// <summary>
+        /// Set by the designer's code from the form's resources; nothing reads it.
+        /// </summary>
+        [Browsable(false)]
+        [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
+        public AxHost.State OcxState { get; set; }
+        
+        [Browsable(false)]
+        [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
+        public virtual System.Collections.Generic.List<EvvaVik.IXGIS_LayerVector> Items {
+            get {
+                return this.ocx.Items;
+            }
+        }
+        
+        public virtual void Open(string path) {
+            this.ocx.Open(path);
+        }
+        
+        public virtual void Add(EvvaVik.IXGIS_LayerVector layer) {
+            this.ocx.Add(layer);
+        }
+        
+        public virtual void FullExtent() {
+            this.ocx.FullExtent();
+        }
+        
+        public virtual void BeginInit() {
+        }
+        
+        public virtual void EndInit() {
+        }
+    }
 }
