@@ -305,7 +305,7 @@ Public Class MapForm
 
         GIS.FullExtent()
 
-        Dim lCount As Integer = childLayer.Items.Count()
+        Dim lCount As Integer = parentLayer.Items.Count()
         If lCount < 1 Then
             pLog(2, "- No records found in parent [T4]")
             processError = True
