@@ -254,7 +254,7 @@ namespace EvvaVik {
             try {
                 using (var reader = Shapefile.OpenRead(Path)) {
                     shapeType = reader.ShapeType;
-                    Fields.AddRange(reader.Fields.Select(f => NewField(f.Name, f.FieldType, f.Length, f.NumericScale)));
+                    Fields.AddRange(reader.Fields.Select(CopyField));
                     while (reader.Read()) {
                         var shape = new XGIS_Shape(this, reader.Geometry);
                         foreach (DbfField field in reader.Fields) {
@@ -342,7 +342,7 @@ namespace EvvaVik {
         public void ImportStructure(IXGIS_LayerVector layer) {
             foreach (DbfField field in ((XGIS_LayerSHP)layer).Fields) {
                 if (FindField(field.Name) < 0) {
-                    Fields.Add(NewField(field.Name, field.FieldType, field.Length, field.NumericScale));
+                    Fields.Add(CopyField(field));
                 }
             }
         }
@@ -361,7 +361,7 @@ namespace EvvaVik {
         }
 
         private void Write(string path, IEnumerable<IXGIS_Shape> shapes, XGIS_ShapeType type) {
-            var fields = Fields.Select(f => NewField(f.Name, f.FieldType, f.Length, f.NumericScale)).ToArray();
+            var fields = Fields.Select(CopyField).ToArray();
             var options = new NetTopologySuite.IO.Esri.Shapefiles.Writers.ShapefileWriterOptions(type == XGIS_ShapeType.Unknown ? shapeType : ToShapeType(type), fields);
             using (var writer = Shapefile.OpenWrite(path, options)) {
                 foreach (XGIS_Shape shape in shapes) {
@@ -376,6 +376,10 @@ namespace EvvaVik {
 
         private static ShapeType ToShapeType(XGIS_ShapeType type) {
             return type == XGIS_ShapeType.Polygon ? ShapeType.Polygon : ShapeType.NullShape;
+        }
+
+        private static DbfField CopyField(DbfField field) {
+            return NewField(field.Name, field.FieldType, field.Length, field.NumericScale);
         }
 
         private static DbfField NewField(string name, DbfType type, int width, int decimals) {
