@@ -110,7 +110,9 @@ Public Class MapForm
         End If
 
         'Read the data in the Maps file
-        GetMapPathData(mapsPath)
+        If processError = False Then
+            GetMapPathData(mapsPath)
+        End If
 
     End Sub
 
@@ -254,7 +256,7 @@ Public Class MapForm
         End If
 
         'make all shapes editable
-        childLayer.FindFirst(childLayer.Extent, "", Nothing).MakeEditable()
+        childLayer.FindFirst(childLayer.Extent, "", Nothing)?.MakeEditable()
 
         Dim lCountChild As Integer = childLayer.Items.Count()
         If lCountChild < 1 Then
@@ -372,8 +374,8 @@ Public Class MapForm
 
 #Region "ProcessSubBasin"
     ''' <summary>
-    ''' Walks every polygon in the parent file, writes its area into AREASF, then exports the layer
-    ''' back over the same path.
+    ''' Walks every polygon in the parent file, writes its area into the parent field, then exports
+    ''' the layer back over the same path.
     ''' </summary>
     Public Sub ProcessSubBasin()
         Dim parentLayer As IXGIS_LayerVector
@@ -409,7 +411,7 @@ Public Class MapForm
         'make all shapes editable
         Dim parentShape As IXGIS_Shape
 
-        parentLayer.FindFirst(parentLayer.Extent, "", parentShape).MakeEditable()
+        parentLayer.FindFirst(parentLayer.Extent, "", parentShape)?.MakeEditable()
 
         Dim lCount As Int64 = 0
 
@@ -449,7 +451,7 @@ Public Class MapForm
         Do While Not (parentShape Is Nothing)
             parentShape = parentShape.MakeEditable()
             parentShape.Params.Area.Color = RGB(0, 0, 255)
-            parentShape.SetField("AREASF", parentShape.Area)    'only works if DBASE4 & SHP
+            parentShape.SetField(inpFieldNameParent, parentShape.Area)    'only works if DBASE4 & SHP
 
             parentShape = parentLayer.FindNext()
             ProgressBar.PerformStep()

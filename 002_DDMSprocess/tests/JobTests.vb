@@ -6,7 +6,7 @@ Public Class JobTests
     <Fact>
     Public Sub NoMapsPathFails()
         Dim folder As New WorkingFolder()
-        folder.Run()
+        Assert.DoesNotContain("Exception", folder.Run())
         Assert.Contains("- Map file path could not be found", folder.Log())
         Assert.Equal("False", folder.Text("Tatuk_Fail.txt"))
     End Sub
@@ -22,11 +22,11 @@ Public Class JobTests
 
     <Fact>
     Public Sub SubBasinWritesEachPolygonsArea()
-        Dim folder As New WorkingFolder("0101", "SUBBASIN", "", "basins.shp", "", "AREASF", "", "", "0", "0")
+        Dim folder As New WorkingFolder("0101", "SUBBASIN", "", "basins.shp", "", "AREA", "", "", "0", "0")
         folder.WritePolygons("basins.shp", "BASINID", "0 0 10 10|0101", "10 0 13 7|0102", "0 10 1 11|0103")
         folder.Run()
         Assert.Equal({"0101", "0102", "0103"}, folder.Column("basins.shp", "BASINID"))
-        Assert.Equal({"100", "21", "1"}, folder.Column("basins.shp", "AREASF"))
+        Assert.Equal({"100", "21", "1"}, folder.Column("basins.shp", "AREA"))
         Assert.Contains("+ SubBasins Completed successfully", folder.Log())
         Assert.Equal("True", folder.Text("Tatuk_Pass.txt"))
     End Sub

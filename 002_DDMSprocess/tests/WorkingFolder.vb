@@ -15,7 +15,10 @@ Public Class WorkingFolder
         End If
     End Sub
 
-    Public Sub Run()
+    ''' <summary>
+    ''' Returns what the program printed.
+    ''' </summary>
+    Public Function Run() As String
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DDMSprocess.exe") & """")
         start.WorkingDirectory = Folder
         start.UseShellExecute = False
@@ -36,8 +39,11 @@ Public Class WorkingFolder
                 program.Kill()
                 Throw New TimeoutException("DDMSprocess did not exit: " & output.ToString())
             End If
+            ' Waiting with no timeout also waits for the last of the redirected output.
+            program.WaitForExit()
         End Using
-    End Sub
+        Return output.ToString()
+    End Function
 
     Public Function Text(name As String) As String
         Return File.ReadAllText(Path.Combine(Folder, name)).Trim()
