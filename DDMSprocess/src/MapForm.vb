@@ -493,7 +493,7 @@ Public Class MapForm
     ''' area, and any child fields.
     ''' </summary>
     Public Sub LayerIntersect(ByVal inpShpTarget As String, ByVal inpShpClip As String, ByVal inpShpResult As String)
-        Dim r0 As Long
+        Dim lCount As Long
         Dim rLayer As IXGIS_LayerSHP
         Dim tLayer As IXGIS_LayerVector
         Dim cLayer As IXGIS_LayerVector
@@ -575,53 +575,53 @@ Public Class MapForm
         End If
 
         'get the count of items for later
-        r0 = 0
-        cShape = tLayer.FindFirst(tLayer.Extent, "", Nothing)
-        Do While Not (cShape Is Nothing)
-            r0 = r0 + 1
-            cShape = tLayer.FindNext()
+        lCount = 0
+        tShape = tLayer.FindFirst(tLayer.Extent, "", Nothing)
+        Do While Not (tShape Is Nothing)
+            lCount = lCount + 1
+            tShape = tLayer.FindNext()
         Loop
 
         ProgressBar.Visible = True
         ProgressBar.Minimum = 1
-        ProgressBar.Maximum = r0 + 1
+        ProgressBar.Maximum = lCount + 1
         ProgressBar.Value = 1
         ProgressBar.Step = 1
 
         'add the confluences based on location
-        cShape = tLayer.FindFirst(tLayer.Extent, "", Nothing)
+        tShape = tLayer.FindFirst(tLayer.Extent, "", Nothing)
 
-        Do While Not (cShape Is Nothing)
-            If cShape.GetField("BASINID") = inpMajorBasinID Then
-                tShape = cLayer.FindFirst(tLayer.Extent, "", cShape, "T", False)
+        Do While Not (tShape Is Nothing)
+            If tShape.GetField("BASINID") = inpMajorBasinID Then
+                cShape = cLayer.FindFirst(tLayer.Extent, "", tShape, "T", False)
 
-                Do While Not (tShape Is Nothing)
+                Do While Not (cShape Is Nothing)
                     ' Combine returns Nothing when the two shapes do not intersect, and those
                     ' pairs are skipped.
-                    rShape = tUtil.Combine(cShape, tShape, XGIS_TopologyCombineType.Intersection)
+                    rShape = tUtil.Combine(tShape, cShape, XGIS_TopologyCombineType.Intersection)
                     If Not (rShape Is Nothing) Then
                         rShape = rLayer.AddShape(rShape, False)
-                        rShape.CopyFields(cShape)
+                        rShape.CopyFields(tShape)
                         rShape = rShape.MakeEditable
                         ' The area is stored as text with up to two decimals. For example,
                         ' 1234.567 becomes "1234.57" and 1234.5 becomes "1234.5".
                         rShape.SetField(inpFieldNameParent, Format(rShape.Area, "##########.##"))
                         'add the child1s into the parent layer
                         If (bChild1 = True) Then
-                            rShape.SetField(inpFieldNameChild1, tShape.GetField(inpFieldNameChild1))
+                            rShape.SetField(inpFieldNameChild1, cShape.GetField(inpFieldNameChild1))
                         End If
 
                         'add the child2s into the parent layer
                         If (bChild2 = True) Then
-                            rShape.SetField(inpFieldNameChild2, tShape.GetField(inpFieldNameChild2))
+                            rShape.SetField(inpFieldNameChild2, cShape.GetField(inpFieldNameChild2))
                         End If
                     End If
 
-                    tShape = cLayer.FindNext()
+                    cShape = cLayer.FindNext()
                 Loop
             End If
 
-            cShape = tLayer.FindNext()
+            tShape = tLayer.FindNext()
             ProgressBar.PerformStep()
         Loop
 
