@@ -53,7 +53,7 @@ Public Class MapForm
         ' progress bar visible while it works.
         Me.Show()
 
-        ' These codes pick the branch in checkInputFiles and must stay in step with it.
+        ' These codes pick the branch in checkInputFiles.
         DDMSmapfile = 0
         DDMSresult = 1
         DDMSparent = 2
@@ -701,7 +701,7 @@ Public Class MapForm
     ''' the log on 5.
     ''' </summary>
     Public Sub AppExit()
-        Dim FN As Object = 99
+        Dim FN As Integer = 99
 
         'IF ERROR OCCURS THEN WRITE THIS TO TEXT FILE AND READ BY TCL
         If processError = False Then
@@ -749,7 +749,7 @@ Public Class MapForm
     Public Sub checkInputFiles(ByVal fileCode As Integer)
 
         'Map Path File
-        If fileCode = 0 Then
+        If fileCode = DDMSmapfile Then
             If My.Computer.FileSystem.FileExists(mapsPath) = False Then
                 pLog(2, "- Map file path could not be found")
                 processError = True
@@ -760,7 +760,7 @@ Public Class MapForm
         End If
 
         'Results path file
-        If fileCode = 1 Then
+        If fileCode = DDMSresult Then
             If My.Computer.FileSystem.FileExists(inpPathResultsFile) = False Then
                 pLog(2, "- Results file path could not be found")
                 processError = True
@@ -771,7 +771,7 @@ Public Class MapForm
         End If
 
         'Parent path file
-        If fileCode = 2 Then
+        If fileCode = DDMSparent Then
             If My.Computer.FileSystem.FileExists(inpPathParentFile) = False Then
                 pLog(2, "- Parent file path could not be found")
                 processError = True
@@ -782,7 +782,7 @@ Public Class MapForm
         End If
 
         'Child path file
-        If fileCode = 3 Then
+        If fileCode = DDMSchild Then
             If My.Computer.FileSystem.FileExists(inpPathChildFile) = False Then
                 pLog(2, "- Child file path could not be found")
                 processError = True
